@@ -197,7 +197,7 @@ Partial Public Class Application
         ' The value labelled "Line Number" is the frame count of the exception's stack trace.
         ' e.Handled is never set, so the exception still goes on to default handling after the
         ' report.
-        Dim err As New Diagnostics.StackTrace(e.Exception, True)
+        Dim err As New System.Diagnostics.StackTrace(e.Exception, True)
         ErrorReport.GenerateReport("Line Number: " & err.FrameCount.ToString & " _ " & "Error: " & e.Exception.ToString, e.Exception.Message.ToString, ErrorReportSite)
     End Sub
 End Class

@@ -38,7 +38,7 @@ Partial Public Class Application
     Public Sub FirstRun()
         ' Quick help shows only while the saved run count is below 1, which is the first run.
         If My.Settings.NumberofRuns < 1 Then
-            QuickHelpWindow.ShowDialog()
+            Call New QuickHelpWindow().ShowDialog()
         End If
         ' "+= +1" adds one. The count is saved at once so that the next start skips quick help.
         My.Settings.NumberofRuns += +1
