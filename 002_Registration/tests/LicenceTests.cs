@@ -18,43 +18,40 @@ public class LicenceTests
         }
     }
 
-    private static string HardwareID()
-    {
-        return GetSysInfo.GetProcessorId() + GetSysInfo.GetMotherBoardID();
-    }
+    private static readonly string HardwareID = GetSysInfo.GetProcessorId() + GetSysInfo.GetMotherBoardID();
 
     [Fact]
     public void LicenceFileMatchesOnlyItsHardwareAndSignedMessage()
     {
         Keypair keys = Keypair.CreateNewKeys();
-        string licence = MakeLicence(keys.Privatekey, "trial&" + HardwareID());
+        string licence = MakeLicence(keys.Privatekey, "trial&" + HardwareID);
         string file = Path.GetTempFileName();
         File.WriteAllText(file, licence);
 
-        Assert.Equal(true, Activation.CheckActivation("LicenceTest", file, HardwareID(), false, keys.Publickey));
+        Assert.Equal(true, Activation.CheckActivation("LicenceTest", file, HardwareID, false, keys.Publickey));
         Assert.Equal(false, Activation.CheckActivation("LicenceTest", file, "another machine", false, keys.Publickey));
 
         string signature = null, message = null;
         Activation.FindCodes(licence, ref signature, ref message);
         string changed = signature + Convert.ToBase64String(Encoding.UTF8.GetBytes("trial&another machine"));
         Assert.NotEqual(true, Activation.DecryptMessage(changed, "LicenceTest", false, "another machine", keys.Publickey));
-        Assert.Equal(false, Activation.CheckActivation("LicenceTest", Path.Combine(Path.GetTempPath(), "no such licence"), HardwareID(), false, keys.Publickey));
+        Assert.Equal(false, Activation.CheckActivation("LicenceTest", Path.Combine(Path.GetTempPath(), "no such licence"), HardwareID, false, keys.Publickey));
     }
 
     [Fact]
     public void FirstActivationWritesTheLicenceFile()
     {
         Keypair keys = Keypair.CreateNewKeys();
-        string licence = MakeLicence(keys.Privatekey, "trial&" + HardwareID());
+        string licence = MakeLicence(keys.Privatekey, "trial&" + HardwareID);
         string folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Calsavex", "FirstActivationTest");
         Directory.CreateDirectory(folder);
         string file = Path.Combine(folder, Activation.LicenseFileName);
         File.Delete(file);
 
-        Assert.Equal(true, Activation.DecryptMessage(licence, "FirstActivationTest", true, HardwareID(), keys.Publickey));
+        Assert.Equal(true, Activation.DecryptMessage(licence, "FirstActivationTest", true, HardwareID, keys.Publickey));
         Assert.True(Activation.AppActivated);
         Assert.Equal(licence, File.ReadAllText(file));
-        Assert.Equal(true, Activation.CheckActivation("FirstActivationTest", file, HardwareID(), false, keys.Publickey));
+        Assert.Equal(true, Activation.CheckActivation("FirstActivationTest", file, HardwareID, false, keys.Publickey));
     }
 
     [Fact]

@@ -143,8 +143,9 @@ namespace System.Management
             foreach (string line in File.ReadAllLines("/proc/cpuinfo"))
             {
                 int colon = line.IndexOf(':');
-                if (colon > 0 && !lines.ContainsKey(line.Substring(0, colon).Trim()))
-                    lines[line.Substring(0, colon).Trim()] = line.Substring(colon + 1).Trim();
+                string name = colon > 0 ? line.Substring(0, colon).Trim() : null;
+                if (name != null && !lines.ContainsKey(name))
+                    lines[name] = line.Substring(colon + 1).Trim();
             }
             string[] names = lines.ContainsKey(x86[0]) ? x86 : arm;
             string id = "";
