@@ -37,4 +37,18 @@ Public Class UpdaterFormTests
         site.Stop()
     End Sub
 
+    <Fact>
+    Public Sub FormIsMadeFromTheExeAloneInAFolder()
+        ' The assistant's Updater copies UpdaterApplication2.exe alone into its program folder.
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim exe As String = Path.Combine(folder, "UpdaterApplication2.exe")
+        File.Copy(GetType(WindowsApplication1.UpdaterForm).Assembly.Location, exe)
+        Dim domain As AppDomain = AppDomain.CreateDomain("alone", Nothing, New AppDomainSetup With {.ApplicationBase = folder})
+        Try
+            CType(domain.CreateInstanceFromAndUnwrap(exe, "WindowsApplication1.UpdaterForm"), IDisposable).Dispose()
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Sub
+
 End Class
