@@ -854,9 +854,9 @@ Partial Public Class MainWindow
         ' duration and ends at the same time.
         AddHandler HeightAnimation.Completed, AddressOf CloseSliderWindow
         ' These sizes match the open targets in SliderOpen.
-        HeightAnimation.From = 550
+        HeightAnimation.From = 640
         HeightAnimation.To = 0
-        WidthAnimation.From = 600
+        WidthAnimation.From = 760
         WidthAnimation.To = 0
         HeightAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.15))
         WidthAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.15))
@@ -908,9 +908,9 @@ Partial Public Class MainWindow
         ' The content fades in only after the border has grown, for about 0.5 s in total.
         AddHandler HeightAnimation.Completed, AddressOf ShowContent
         HeightAnimation.From = 0
-        HeightAnimation.To = 550
+        HeightAnimation.To = 640
         WidthAnimation.From = 0
-        WidthAnimation.To = 600
+        WidthAnimation.To = 760
         HeightAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.25))
         WidthAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.25))
         Slider.Border1.BeginAnimation(FrameworkElement.HeightProperty, HeightAnimation)

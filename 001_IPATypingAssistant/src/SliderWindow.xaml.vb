@@ -218,12 +218,13 @@ Partial Public Class SliderWindow
                             TXTIPACons2.FontFamily = MainFont
                             TXTIPACons2.FontSize = MainFontSize
                             If TempChar <> " " Then
-                                ' "*" makes an empty, clickable slot but does not advance TBWidth,
-                                ' so the next symbol is placed on top of it.
+                                ' "*" makes an empty, clickable slot that takes its own place, so the
+                                ' next symbol is placed beside it.
                                 If TempChar = "*" Then
                                     Grid1.Background = New SolidColorBrush(Colors.White)
                                     TXTIPACons2.Text = ""
                                     bdrCons2.Child = TXTIPACons2
+                                    TBWidth = TBWidth + ElementWidth
                                     Grid1.Children.Add(bdrCons2)
                                     bdrCons.Child = Grid1
                                     AddHandler TXTIPACons2.MouseLeftButtonDown, AddressOf LBLclick

@@ -38,6 +38,8 @@ Public Class ChartTablesTests
             Dim Table = Load(Name)
             Assert.Equal(2, Table.Columns.Count)
             Assert.All(Table.Rows.Cast(Of DataRow)(), Sub(R) Assert.NotEqual("", R(1)))
+            ' A diacritic is written as its letter and the combining mark, so the chart offers the mark.
+            Assert.All(Table.Rows.Cast(Of DataRow)(), Sub(R) Assert.Equal(CStr(R(1)).Normalize(Text.NormalizationForm.FormD), R(1)))
         Next
         Assert.Contains("<Modulus>", Shipped.GetString("_public"))
         Assert.DoesNotContain("<D>", Shipped.GetString("_public"))
