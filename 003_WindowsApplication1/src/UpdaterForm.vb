@@ -99,7 +99,8 @@ Public Class UpdaterForm
         Catch ex As Exception
         End Try
 
-        If DownloaderThread.IsAlive = False Then
+        ' Calls queued before the timer stopped find it disabled, so the prompt and the setup run once.
+        If DownloaderThread.IsAlive = False And Timer1.Enabled Then
             Timer1.Stop()
             Timer1.Enabled = False
             MsgBox("Press OK to Run Setup File", MsgBoxStyle.Information, "Updater Application")
