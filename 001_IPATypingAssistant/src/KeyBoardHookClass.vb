@@ -181,6 +181,7 @@ Public Class KeyBoardHookClass
 
                         End If
 
+SkipIf:
                         ' Clears the cycle so the next press is counted as a new key.
                         If LastKey = True Then
                             NumberofKeysTyped = 0
@@ -205,7 +206,6 @@ Public Class KeyBoardHookClass
 
 
                         My.Application.MainWin.ResetHighlights()
-                        Code = CallNextHookEx(_hookID, nCode, wParam, lParam)
                     Else
 
                         Call FindCharacter_2(KeyCharDisplayIPAAssisant, KeyCharDisplayC1, KeyCharDisplayC2, KeyCharDisplayC3, KeyCharDisplayC4, KeyCharDisplayC5)
@@ -226,7 +226,6 @@ Public Class KeyBoardHookClass
                     NumberofKeysTyped = 0
 
                     My.Application.MainWin.ResetHighlights()
-                    Code = CallNextHookEx(_hookID, nCode, wParam, lParam)
                 End If
 
             End If
@@ -234,7 +233,8 @@ Public Class KeyBoardHookClass
 
         End If
 
-SkipIf:
+        ' Every event that is not swallowed above is passed on to the next hook.
+        If Code = IntPtr.Zero Then Code = CallNextHookEx(_hookID, nCode, wParam, lParam)
         Return Code
     End Function
 

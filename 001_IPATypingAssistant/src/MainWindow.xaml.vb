@@ -311,11 +311,13 @@ Partial Public Class MainWindow
 
     Sub SetNotifyIcon()
 
-        ' Tray Icon Settings 
-        iconStream = Application.GetResourceStream(New Uri("/Ico/IPAlogo.ico", UriKind.Relative)).Stream
-        iconStream1 = Application.GetResourceStream(New Uri("/Ico/IPAlogo2.ico", UriKind.Relative)).Stream
-        Icon1 = New System.Drawing.Icon(iconStream)
-        Icon2 = New System.Drawing.Icon(iconStream1)
+        ' Tray Icon Settings: both icons are made once and reused on every toggle.
+        If Icon1 Is Nothing Then
+            iconStream = Application.GetResourceStream(New Uri("/Ico/IPAlogo.ico", UriKind.Relative)).Stream
+            iconStream1 = Application.GetResourceStream(New Uri("/Ico/IPAlogo2.ico", UriKind.Relative)).Stream
+            Icon1 = New System.Drawing.Icon(iconStream)
+            Icon2 = New System.Drawing.Icon(iconStream1)
+        End If
 
         Dim stream As New BitmapImage(New Uri("/Image/powerbutton.png", UriKind.Relative))
         Dim stream2 As New BitmapImage(New Uri("/Image/powerbuttonoff.png", UriKind.Relative))
@@ -850,9 +852,10 @@ Partial Public Class MainWindow
         ' The content is hidden before the border shrinks so it is not drawn squashed.
         Slider.SliderGrid.Visibility = Visibility.Hidden
 
-        ' The window is closed when the height animation ends. The width animation has the same
-        ' duration and ends at the same time.
-        AddHandler HeightAnimation.Completed, AddressOf CloseSliderWindow
+        ' This window is closed when the height animation ends, even if a click has opened a new
+        ' slider meanwhile. The width animation has the same duration and ends at the same time.
+        Dim ClosingSlider As SliderWindow = Slider
+        AddHandler HeightAnimation.Completed, Sub() CloseSliderWindow(ClosingSlider)
         ' These sizes match the open targets in SliderOpen.
         HeightAnimation.From = 640
         HeightAnimation.To = 0
@@ -883,8 +886,8 @@ Partial Public Class MainWindow
 
     End Sub
 
-    Sub CloseSliderWindow()
-        Slider.Close()
+    Sub CloseSliderWindow(ClosingSlider As SliderWindow)
+        ClosingSlider.Close()
     End Sub
 
     Sub SliderOpen()

@@ -13,7 +13,7 @@ Public Class Updater
     Public SenderRoutine As String
     Public ConnectedtoInternet As Boolean
     Dim UpdaterDataSet As New DataSet
-    Dim VersionNoNew As Integer
+    Dim VersionNoNew As Version
 
     Public Sub CheckForUpdatesToolStrip()
         Dim SearchThread As System.Threading.Thread = New System.Threading.Thread(AddressOf CheckForUpdates)
@@ -30,14 +30,14 @@ Public Class Updater
     Public Sub CheckVersionStatus()
         CreateUpdaterDataSet()
 
-        Dim VersionNoOld As Integer = UpdaterDataSet.Tables(0).Rows(0)(0)
+        Dim VersionNoOld As Version = New Version(UpdaterDataSet.Tables(0).Rows(0)(0))
 
         UpDateAvailable = False
 
         Try
             UpdaterDataSet.Reset()
             UpdaterDataSet.ReadXml(My.Application.ApplicationPath + "\version.xml", XmlReadMode.ReadSchema)
-            VersionNoNew = UpdaterDataSet.Tables(0).Rows(0)(0)
+            VersionNoNew = New Version(UpdaterDataSet.Tables(0).Rows(0)(0))
             URLDownload = UpdaterDataSet.Tables(0).Rows(2)(1)
 
             If VersionNoNew > VersionNoOld Then
@@ -78,14 +78,15 @@ Public Class Updater
                         File.Delete(My.Application.ApplicationPath + UpdaterAppName)
                     Catch ex As Exception
                     End Try
-                    My.Computer.FileSystem.CopyFile(My.Application.Info.DirectoryPath.ToString & UpdaterAppName, My.Application.ApplicationPath + UpdaterAppName)
                     Try
+                        My.Computer.FileSystem.CopyFile(My.Application.Info.DirectoryPath.ToString & UpdaterAppName, My.Application.ApplicationPath + UpdaterAppName)
                         Dim p As New Process
                         Dim info As New ProcessStartInfo(My.Application.ApplicationPath + UpdaterAppName)
                         p.StartInfo = info
                         p.Start()
                         End
                     Catch ex As Exception
+                        MsgBox("The updater could not be started: " & ex.Message, MsgBoxStyle.Exclamation, My.Application.MSGBoxTitle)
                     End Try
 
                 ElseIf MsgBoxResult = MsgBoxResult.Cancel Then
@@ -172,14 +173,8 @@ Public Class Updater
     End Sub
 
     Public Sub LoadVersionInfoIntoTable(ByVal VersionString As String)
-        Dim VersionInfo As String = ""
-        For Each x In VersionString
-            If x <> "." Then
-                VersionInfo = VersionInfo & x
-            End If
-        Next
-
-        UpdaterDataSet.Tables(0).Rows(0)(0) = VersionInfo
-        VersionNoNew = VersionInfo
+        ' The version keeps its dots, so each part is compared as a number of its own.
+        UpdaterDataSet.Tables(0).Rows(0)(0) = VersionString
+        VersionNoNew = New Version(VersionString)
     End Sub
 End Class

@@ -18,7 +18,7 @@ Public Class UpdaterFormTests
         table.Columns.Add("Var1")
         table.Columns.Add("Var2")
         table.Columns.Add("ID")
-        table.Rows.Add("1001", "13", "1")
+        table.Rows.Add("1.0.0.1", "13", "1")
         table.Rows.Add("SetupFileLocation", Path.Combine(folder, "ITASetup.exe"), "2")
         table.Rows.Add("URL", "http://127.0.0.1:" & port & "/ITASetup.exe", "3")
         table.Rows.Add("ApplicationName", "IPA Typing Assistant", "4")
