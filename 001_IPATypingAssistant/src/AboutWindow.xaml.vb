@@ -17,7 +17,7 @@ Public Class AboutDialog
         Hide()
     End Sub
 
-    Private Sub Window2_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub AboutDialog_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' These values come from the assembly attributes, so the dialog needs no edits when the
         ' version changes.
         Me.Title = "About " & My.Application.Info.ProductName

@@ -166,7 +166,7 @@ Partial Public Class MainWindow
     End Sub
 
 
-    Private Sub Timer1_Timer() Handles Timer_ActiveWindowCheck.Tick
+    Private Sub Timer_ActiveWindowCheck_Tick() Handles Timer_ActiveWindowCheck.Tick
 
         ActiveWindow.ActiveWindowCheck()
 
@@ -551,7 +551,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub Label6Click(sender As Object, e As System.EventArgs) Handles Label6.MouseLeftButtonDown
+    Private Sub Label6_Click(sender As Object, e As System.EventArgs) Handles Label6.MouseLeftButtonDown
         If Not Label6.Content = "" Then
             My.Application.ChangeCharacterMouseClick(Label6.Content)
         End If
@@ -816,7 +816,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles BTNExit.Click
+    Private Sub BTNExit_Click(sender As Object, e As RoutedEventArgs) Handles BTNExit.Click
 
 
         ShowHideMainWindow()
@@ -959,11 +959,11 @@ Partial Public Class MainWindow
         Slider.Top = ypos
     End Sub
 
-    Private Sub Button1_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles BTNExit.MouseEnter
+    Private Sub BTNExit_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles BTNExit.MouseEnter
         Me.Cursor = System.Windows.Input.Cursors.Hand
     End Sub
 
-    Private Sub Button1_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles BTNExit.MouseLeave
+    Private Sub BTNExit_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles BTNExit.MouseLeave
         Me.Cursor = System.Windows.Input.Cursors.Arrow
     End Sub
 

@@ -16,14 +16,14 @@ Public Class ManualActivationWindow
         TextBoxInstallationCode.Text = My.Application.PCHardwareID
     End Sub
 
-    Private Sub labelmanualact_MouseEnter(sender As Object, e As MouseEventArgs) Handles LBLActPage.MouseEnter
+    Private Sub LBLActPage_MouseEnter(sender As Object, e As MouseEventArgs) Handles LBLActPage.MouseEnter
         ' Keep the current brush so MouseLeave can restore it exactly.
         PrevColor = LBLActPage.Foreground
         LBLActPage.Foreground = New SolidColorBrush(Colors.Fuchsia)
         Cursor = Cursors.Hand
     End Sub
 
-    Private Sub labelmanualact_MouseLeave(sender As Object, e As MouseEventArgs) Handles LBLActPage.MouseLeave
+    Private Sub LBLActPage_MouseLeave(sender As Object, e As MouseEventArgs) Handles LBLActPage.MouseLeave
         LBLActPage.Foreground = PrevColor
         Cursor = Cursors.Arrow
     End Sub

@@ -6,7 +6,7 @@ Imports System.Windows.Media.Animation
 Partial Public Class SplashWindow
     Friend WithEvents TimerSleep As New DispatcherTimer
     Dim Counter As Integer = 0
-    Private Sub Window4_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub SplashWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Copyrightlabel.Content = My.Application.Info.Copyright.ToString()
         VersionLabel.Content = "Version " & My.Application.Info.Version.ToString()
         If My.Application.HideSplash = False Then
@@ -25,7 +25,7 @@ Partial Public Class SplashWindow
         End If
     End Sub
 
-    Public Sub Timer1_tick() Handles TimerSleep.Tick
+    Public Sub TimerSleep_Tick() Handles TimerSleep.Tick
 
         Counter += 1
         ' This matches only once because EndSplash disables the timer.

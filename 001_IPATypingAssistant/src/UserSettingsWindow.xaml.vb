@@ -52,7 +52,7 @@ Public Class UserSettingsWindow
         Me.Close()  'Close the Settings Dialog
     End Sub
 
-    Private Sub VisualCheckBox_Click(sender As Object, e As Windows.RoutedEventArgs) Handles DisableCheckBox.Click
+    Private Sub DisableCheckBox_Click(sender As Object, e As Windows.RoutedEventArgs) Handles DisableCheckBox.Click
         ' IsChecked is a nullable Boolean, so a null state matches neither branch and leaves the
         ' setting unchanged.
         If DisableCheckBox.IsChecked = True Then
@@ -124,7 +124,7 @@ Public Class UserSettingsWindow
         My.Settings.ApplicationSize = 3
     End Sub
 
-    Private Sub StartupShowCheckbox_Checked(sender As Object, e As Windows.RoutedEventArgs) Handles StartupShowCheckbox.Click
+    Private Sub StartupShowCheckbox_Click(sender As Object, e As Windows.RoutedEventArgs) Handles StartupShowCheckbox.Click
         If StartupShowCheckbox.IsChecked = True Then
             My.Settings.ShowOnStartup = True
         Else
@@ -137,11 +137,11 @@ Public Class UserSettingsWindow
     ''' <summary>
     ''' Fills the controls from the stored settings each time the window loads.
     ''' </summary>
-    Private Sub Window1_Loaded(sender As Object, e As Windows.RoutedEventArgs) Handles Me.Loaded
+    Private Sub UserSettingsWindow_Loaded(sender As Object, e As Windows.RoutedEventArgs) Handles Me.Loaded
         UpdateSettingsCheckBoxes()
     End Sub
 
-    Private Sub StartupShowCheckbox_Checked_1(sender As Object, e As Windows.RoutedEventArgs) Handles StartupShowCheckbox.Checked
+    Private Sub StartupShowCheckbox_Checked(sender As Object, e As Windows.RoutedEventArgs) Handles StartupShowCheckbox.Checked
 
     End Sub
 
