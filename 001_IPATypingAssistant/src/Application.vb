@@ -12,7 +12,7 @@ Partial Public Class Application
     ''' CreateProgramFolder makes sure it exists.
     ''' </summary>
     Public ApplicationPath As String = AppDataFolder & "\Calsavex\" & My.Application.Info.ProductName
-    Public StartupPath As String = My.Application.Info.DirectoryPath.ToString
+    Public StartupPath As String = My.Application.Info.DirectoryPath
     Public MSGBoxTitle As String = "IPA Typing Assistant"
     Public WebSite As String = "http://www.calsavexsoftware.example/"
     Public ActivationURL As String = "http://calsavexsoftware.example/activation-code-request"
@@ -111,7 +111,7 @@ Partial Public Class Application
         Try
             Dim InfoDir As New System.IO.DirectoryInfo(Folder)
             Dim ACL As System.Security.AccessControl.DirectorySecurity = InfoDir.GetAccessControl()
-            Dim CurrentUserName As String = Environment.UserDomainName & "\" & Environment.UserName.ToString
+            Dim CurrentUserName As String = Environment.UserDomainName & "\" & Environment.UserName
             ACL.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(CurrentUserName, System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.AccessControlType.Allow))
             System.IO.Directory.SetAccessControl(Folder, ACL)
         Catch ex As Exception
@@ -198,6 +198,6 @@ Partial Public Class Application
         ' e.Handled is never set, so the exception still goes on to default handling after the
         ' report.
         Dim err As New System.Diagnostics.StackTrace(e.Exception, True)
-        ErrorReport.GenerateReport("Line Number: " & err.FrameCount.ToString & " _ " & "Error: " & e.Exception.ToString, e.Exception.Message.ToString, ErrorReportSite)
+        ErrorReport.GenerateReport("Line Number: " & err.FrameCount.ToString & " _ " & "Error: " & e.Exception.ToString, e.Exception.Message, ErrorReportSite)
     End Sub
 End Class

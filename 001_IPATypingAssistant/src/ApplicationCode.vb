@@ -40,8 +40,8 @@ Partial Public Class Application
         If My.Settings.NumberofRuns < 1 Then
             Call New QuickHelpWindow().ShowDialog()
         End If
-        ' "+= +1" adds one. The count is saved at once so that the next start skips quick help.
-        My.Settings.NumberofRuns += +1
+        ' The count is saved at once so that the next start skips quick help.
+        My.Settings.NumberofRuns += 1
         My.Settings.Save()
     End Sub
 
@@ -112,7 +112,7 @@ Partial Public Class Application
         KeyBoardHookClass.UnHook()             ' This unhooks the keyboard from the sendkeys.
         ActiveWindow.ActivateApplication()     ' This Reactivates the previous foreground window.
         If character IsNot Nothing Then
-            My.Computer.Keyboard.SendKeys(character.ToString(), True)
+            My.Computer.Keyboard.SendKeys(character, True)
         End If
         KeyBoardHookClass.StartHook()          ' The user_keyBoardNarrator procedure is no longer fired by the internal input queue.
         IPACharSentViaUserClick = False     'Reset Userclick for the next loop

@@ -69,9 +69,9 @@ Public Class KeyBoardHookClass
         Dim Code As IntPtr
 
         Dim KeyPress = False
-        Dim Panel = False
-        Dim AppEnable1 As Boolean
-        Dim AppEnable2 As Boolean = False
+        Dim ShortcutHandled = False
+        Dim LeftShiftKey As Boolean
+        Dim RightShiftKey As Boolean = False
 
         DeletePrevChar = False
 
@@ -83,8 +83,8 @@ Public Class KeyBoardHookClass
 
         ' 0xA0 and 0xA1 are the left and right Shift virtual keys. Any nonzero state counts as
         ' down.
-        AppEnable1 = GetAsyncKeyState(&HA0) <> 0
-        AppEnable2 = GetAsyncKeyState(&HA1) <> 0
+        LeftShiftKey = GetAsyncKeyState(&HA0) <> 0
+        RightShiftKey = GetAsyncKeyState(&HA1) <> 0
 
         ' 0x10 and 0x11 are the generic Shift and Control virtual keys.
         ShiftKey = GetAsyncKeyState(&H10) <> 0
@@ -96,17 +96,17 @@ Public Class KeyBoardHookClass
             ' vkCode is the first field of the structure that lParam points to.
             vkCode = Marshal.ReadInt32(lParam)
 
-            ' Ctrl+Shift+V toggles the helper. Panel keeps this same press from also being
+            ' Ctrl+Shift+V toggles the helper. ShortcutHandled keeps this same press from also being
             ' translated as a shifted V below.
             If vkCode = KeyInterop.VirtualKeyFromKey(Key.V) And CTRLKey And ShiftKey Then
                 My.Application.MainWin.ShortcutEnableDisableApp()
-                Panel = True
+                ShortcutHandled = True
             End If
 
             If My.Application.HookRunning = True Then
 
 
-                If ShiftKey And Panel = False Then
+                If ShiftKey And ShortcutHandled = False Then
 
                     If My.Settings.AppEnabled = True Then
 
@@ -191,7 +191,7 @@ SkipIf:
 
                     End If
 
-                ElseIf ShiftKey = False And AppEnable1 = False And AppEnable2 = False Then
+                ElseIf ShiftKey = False And LeftShiftKey = False And RightShiftKey = False Then
 
 
                     Call DisplayChar(vkCode, KeyCharDisplayIPAAssisant, KeyPress)
@@ -208,7 +208,7 @@ SkipIf:
                         My.Application.MainWin.ResetHighlights()
                     Else
 
-                        Call FindCharacter_2(KeyCharDisplayIPAAssisant, KeyCharDisplayC1, KeyCharDisplayC2, KeyCharDisplayC3, KeyCharDisplayC4, KeyCharDisplayC5)
+                        Call FindDisplayCharacters(KeyCharDisplayIPAAssisant, KeyCharDisplayC1, KeyCharDisplayC2, KeyCharDisplayC3, KeyCharDisplayC4, KeyCharDisplayC5)
 
                         PreviousChar = KeyCharDisplayIPAAssisant
                         PreviousRomanChar = PreviousChar
@@ -420,7 +420,6 @@ SkipIf:
     Public Shared Sub FindCharacter(TypedKey As String, ByRef CharacterSend As String, NoKeysTyped As Integer, ByRef NumberofCharacters As Integer, ByRef C1 As String, ByRef C2 As String, ByRef C3 As String, ByRef C4 As String, ByRef C5 As String)
 
 
-        Dim KeyFound As Boolean = False
         Dim NoRows = My.Application.PhonemeDataSet.Tables(0).Rows.Count
         Dim Row As Integer = 0
         Dim Column As Integer = My.Application.PhonemeDataSet.Tables(0).Columns.Count - 1
@@ -434,7 +433,6 @@ SkipIf:
             CharacterKeyValue = My.Application.PhonemeDataSet.Tables(0).Rows(Row)(0)
 
             If TypedKey = CharacterKeyValue Then
-                KeyFound = True
                 CharacterSend = My.Application.PhonemeDataSet.Tables(0).Rows(Row)(NoKeysTyped)
 
 
@@ -490,13 +488,11 @@ SkipIf:
     ''' Same lookup as FindCharacter, but it only fills the five display slots and sends nothing. If
     ''' no row matches, the slots keep their previous values.
     ''' </summary>
-    Public Shared Sub FindCharacter_2(TypedKey As String, ByRef C1 As String, ByRef C2 As String, ByRef C3 As String, ByRef C4 As String, ByRef C5 As String)
+    Public Shared Sub FindDisplayCharacters(TypedKey As String, ByRef C1 As String, ByRef C2 As String, ByRef C3 As String, ByRef C4 As String, ByRef C5 As String)
 
 
-        Dim KeyFound As Boolean = False
         Dim NoRows = My.Application.PhonemeDataSet.Tables(0).Rows.Count
         Dim Row As Integer = 0
-        Dim Column As Integer = 7
         Dim CharacterKeyValue As String
 
         For i = 1 To NoRows
@@ -504,7 +500,6 @@ SkipIf:
             CharacterKeyValue = My.Application.PhonemeDataSet.Tables(0).Rows(Row)(0)
 
             If TypedKey = CharacterKeyValue Then
-                KeyFound = True
 
                 If My.Application.PhonemeDataSet.Tables(0).Rows(Row)(1) <> Nothing Then
                     C1 = My.Application.PhonemeDataSet.Tables(0).Rows(Row)(1)

@@ -295,8 +295,8 @@ Partial Public Class MainWindow
 
         If My.Settings.DisplayVisual Then
             Visibility = Windows.Visibility.Visible
-            Left = CDbl(My.Settings.XPos)
-            Top = CDbl(My.Settings.YPos)
+            Left = My.Settings.XPos
+            Top = My.Settings.YPos
 
         ElseIf Not My.Settings.DisplayVisual Then
             Visibility = Windows.Visibility.Hidden
@@ -319,15 +319,15 @@ Partial Public Class MainWindow
             Icon2 = New System.Drawing.Icon(iconStream1)
         End If
 
-        Dim stream As New BitmapImage(New Uri("/Image/powerbutton.png", UriKind.Relative))
-        Dim stream2 As New BitmapImage(New Uri("/Image/powerbuttonoff.png", UriKind.Relative))
+        Dim PowerOnImage As New BitmapImage(New Uri("/Image/powerbutton.png", UriKind.Relative))
+        Dim PowerOffImage As New BitmapImage(New Uri("/Image/powerbuttonoff.png", UriKind.Relative))
         If My.Settings.AppEnabled Then
             notifyicon1.Icon = Icon1
-            Image2.Source = stream
+            Image2.Source = PowerOnImage
 
         ElseIf Not My.Settings.AppEnabled Then
             notifyicon1.Icon = Icon2
-            Image2.Source = stream2
+            Image2.Source = PowerOffImage
 
         End If
         notifyicon1.Visible = True
@@ -440,7 +440,7 @@ Partial Public Class MainWindow
                         shadow.BlurRadius = 3
                         shadow.ShadowDepth = 0.5
                         Rect.Effect = shadow
-                        LBLName.Foreground = New SolidColorBrush(Color.FromRgb(0, 0, 255))
+                        LBLName.Foreground = New SolidColorBrush(Colors.Blue)
                         LBLName.FontWeight = FontWeights.Bold
                         ' The negative top margin and equal bottom margin lift the label 5 px
                         ' without changing its height.
@@ -873,8 +873,8 @@ Partial Public Class MainWindow
 
     Sub HideSliderContent()
 
-        Dim stream3 As New BitmapImage(New Uri("/Image/downarrow.png", UriKind.Relative))
-        IMGSlider.Source = stream3
+        Dim DownArrowImage As New BitmapImage(New Uri("/Image/downarrow.png", UriKind.Relative))
+        IMGSlider.Source = DownArrowImage
         Dim OpacityAnimation As New DoubleAnimation
         ' The close runs in sequence: the content fades for 0.15 s, SliderClose shrinks the border
         ' for 0.15 s, then the window closes.
@@ -891,8 +891,8 @@ Partial Public Class MainWindow
     End Sub
 
     Sub SliderOpen()
-        Dim stream2 As New BitmapImage(New Uri("/Image/uparrow.png", UriKind.Relative))
-        IMGSlider.Source = stream2
+        Dim UpArrowImage As New BitmapImage(New Uri("/Image/uparrow.png", UriKind.Relative))
+        IMGSlider.Source = UpArrowImage
 
         ' A closed WPF window cannot be shown again, so every open creates a new SliderWindow.
         ' Closing and the position code act on whichever instance is current.
@@ -937,12 +937,10 @@ Partial Public Class MainWindow
 
         Dim Sliderheight As Integer
         Dim Topy As Integer
-        Dim WhereOnScreen As Integer
 
         ' This reads 0 until the slider content has been laid out.
         Sliderheight = CInt(Slider.SliderGrid.ActualHeight)
         Topy = CInt(Top)
-        WhereOnScreen = Topy - SystemParameters.PrimaryScreenHeight
 
         ' If the slider would reach past the bottom of the primary screen, it is placed above the
         ' window with a 10 px gap. Otherwise it overlaps the window's bottom edge by 25 px.

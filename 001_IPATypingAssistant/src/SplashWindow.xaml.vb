@@ -7,7 +7,7 @@ Partial Public Class SplashWindow
     Friend WithEvents TimerSleep As New DispatcherTimer
     Dim Counter As Integer = 0
     Private Sub SplashWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Copyrightlabel.Content = My.Application.Info.Copyright.ToString()
+        Copyrightlabel.Content = My.Application.Info.Copyright
         VersionLabel.Content = "Version " & My.Application.Info.Version.ToString()
         If My.Application.HideSplash = False Then
 
@@ -40,7 +40,7 @@ Partial Public Class SplashWindow
         ' Closing waits for the 0.25 s fade to finish.
         AddHandler trans.Completed, AddressOf CloseWin
         trans.From = 1
-        trans.[To] = 0
+        trans.To = 0
         trans.Duration = New Duration(TimeSpan.FromSeconds(0.25))
         Me.BeginAnimation(OpacityProperty, trans)
         TimerSleep.IsEnabled = False

@@ -79,7 +79,7 @@ Public Class Updater
                     Catch ex As Exception
                     End Try
                     Try
-                        My.Computer.FileSystem.CopyFile(My.Application.Info.DirectoryPath.ToString & UpdaterAppName, My.Application.ApplicationPath + UpdaterAppName)
+                        My.Computer.FileSystem.CopyFile(My.Application.Info.DirectoryPath & UpdaterAppName, My.Application.ApplicationPath + UpdaterAppName)
                         Dim p As New Process
                         Dim info As New ProcessStartInfo(My.Application.ApplicationPath + UpdaterAppName)
                         p.StartInfo = info
@@ -120,9 +120,9 @@ Public Class Updater
         Dim URLRow As DataRow = dt.NewRow()
         Dim ApplicationNameRow As DataRow = dt.NewRow()
 
-        Dim dc1 As DataColumn = New DataColumn("Var1", Type.GetType("System.String"))
-        Dim dc2 As DataColumn = New DataColumn("Var2", Type.GetType("System.String"))
-        Dim IDCol As DataColumn = New DataColumn("ID", Type.GetType("System.String"))
+        Dim dc1 As DataColumn = New DataColumn("Var1", GetType(String))
+        Dim dc2 As DataColumn = New DataColumn("Var2", GetType(String))
+        Dim IDCol As DataColumn = New DataColumn("ID", GetType(String))
 
         dt.Columns.Add(dc1)
         dt.Columns.Add(dc2)
