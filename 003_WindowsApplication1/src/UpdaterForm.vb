@@ -2,11 +2,11 @@ Public Class UpdaterForm
     Public Stoppedbyuser As Boolean
     Friend WithEvents Timer1 As System.Timers.Timer = New System.Timers.Timer
     Private OnlineFilesize As Int32
-    Public StartUpPath As String = My.Application.Info.DirectoryPath.ToString
+    Public StartUpPath As String = My.Application.Info.DirectoryPath
     Private LocalFileSize As Int32
     Private PreviousLocalFileSize As Int32 = 1
     Private DownloaderThread As Threading.Thread
-    Private StartDownload As Threading.Thread
+    Private ProgressThread As Threading.Thread
     Private Downloader As New System.Net.WebClient
     Private SetupFileLocation As String
     Private URL As String
@@ -15,7 +15,7 @@ Public Class UpdaterForm
     Public VersionUpdaterDataSet As New DataSet
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UpdaterForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         RetrieveApplicationInformation()
         Main()
     End Sub
@@ -46,10 +46,10 @@ Public Class UpdaterForm
         Try
             DownloaderThread = New Threading.Thread(AddressOf DownloaderThreadSub)
             DownloaderThread.Start()
-            StartDownload = New Threading.Thread(AddressOf DisplayProgress) 'display progress thread
-            StartDownload.TrySetApartmentState(Threading.ApartmentState.MTA)
-            StartDownload.Priority = Threading.ThreadPriority.Lowest
-            StartDownload.Start()
+            ProgressThread = New Threading.Thread(AddressOf DisplayProgress) 'display progress thread
+            ProgressThread.TrySetApartmentState(Threading.ApartmentState.MTA)
+            ProgressThread.Priority = Threading.ThreadPriority.Lowest
+            ProgressThread.Start()
         Catch ex As Exception
             Me.Close()
             MsgBox("An error has occurred with your internet connection.  Please connect and retry.  Updates can be found @ http://www.bluefield.example/.", MsgBoxStyle.Exclamation, "Error: No Web Connection Found")
@@ -67,10 +67,10 @@ Public Class UpdaterForm
         Timer1.Start()
     End Sub
 
-    Sub Timer1_Timer() Handles Timer1.Elapsed
+    Sub Timer1_Elapsed() Handles Timer1.Elapsed
         Try
             If ProgressBar1.InvokeRequired Or Label3.InvokeRequired Then
-                Dim d As New CrossThreadInvParaMC(AddressOf Timer1_Timer)
+                Dim d As New CrossThreadInvParaMC(AddressOf Timer1_Elapsed)
                 Me.Invoke(d, Nothing)
                 Return
             End If
@@ -123,7 +123,7 @@ Public Class UpdaterForm
     End Sub
 
 
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub UpdaterForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If DownloaderThread.IsAlive Then
             Stoppedbyuser = True
             DownloaderThread.Abort()
