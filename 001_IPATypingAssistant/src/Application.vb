@@ -54,7 +54,7 @@ Partial Public Class Application
     ''' application shuts down without reading hardware IDs, touching the registry or loading the
     ''' symbol tables.
     ''' </summary>
-    Private Sub Applicaion_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
+    Private Sub Application_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
         '   The following section of code checks off earlier settings
         My.Settings.Upgrade()
         '   If the following line of code gives you trouble, then you probably have a different program activating on your machine that cannot be Catious.

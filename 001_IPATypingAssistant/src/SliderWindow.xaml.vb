@@ -83,8 +83,7 @@ Partial Public Class SliderWindow
             ColW = (TableWidth - (LeftMargin + LastColWidth)) / DTable.Columns.Count
         End If
         'Create any headers 
-        Dim MainFont As New FontFamily
-        MainFont = FontMain.FontFamily
+        Dim MainFont As FontFamily = FontMain.FontFamily
         If HeaderRow Then
             Dim ColCounter As Integer = 0
             ' Header cells start after the first column, because the indices below
@@ -405,11 +404,11 @@ Partial Public Class SliderWindow
             ' put it back.
             PrevColor = ParentBorder.Background
             ParentBorder.Background = New SolidColorBrush(Colors.WhiteSmoke)
-            Dim dpeThree As New Media.Effects.DropShadowEffect
-            dpeThree.Opacity = 0.5
-            dpeThree.BlurRadius = 3
-            dpeThree.ShadowDepth = 0.5
-            ParentBorder.Effect = dpeThree
+            Dim Shadow As New Media.Effects.DropShadowEffect
+            Shadow.Opacity = 0.5
+            Shadow.BlurRadius = 3
+            Shadow.ShadowDepth = 0.5
+            ParentBorder.Effect = Shadow
         End If
         ' A negative top margin lifts the symbol by MarginBottomonMouseEnter pixels while it is
         ' hovered.
